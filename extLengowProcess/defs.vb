@@ -1,0 +1,9 @@
+Public Module defs
+    Public ConnectionString As String
+    Public gOpt As New cOptions
+
+    Public Sub InitLengowData(connection As String)
+        ConnectionString = connection
+        gOpt.LoadOptions()
+    End Sub
+End Module
