@@ -114,7 +114,9 @@ Public Class frmMainTests
     <Fact>
     Public Sub UpdateDownloadsBothFilesOrShowsErrorAndLeavesNoPartialFile()
         Dim server = Directory.CreateDirectory(Path.Combine(Folder, "transfer", "ExtMod")).FullName
-        Dim dll = Path.Combine(server, "extLengowProcess.dll"), updated = Path.Combine(Application.StartupPath, "update", "extLengowProcess.dll")
+        Dim target = Path.Combine(Application.StartupPath, "update")
+        If Directory.Exists(target) Then Directory.Delete(target, True)
+        Dim dll = Path.Combine(server, "extLengowProcess.dll"), updated = Path.Combine(target, "extLengowProcess.dll")
         File.WriteAllText(Path.Combine(server, "extLengowSrv.exe"), "exe")
         File.WriteAllText(dll, "dll")
         Environment.SetEnvironmentVariable("SYVOZA_INFO_URL", New Uri(Folder).AbsoluteUri)
