@@ -1,5 +1,5 @@
 Public Module defs
-    Public ConnectionString As String
+    Friend ConnectionString As String
     Public gOpt As New cOptions
 
     Public Sub InitLengowData(connection As String)

@@ -1,6 +1,6 @@
 ' Stand-in for SQL Server, which these machines lack: listens on 127.0.0.1:1433, answers the part of TDS
 ' that Mono's SqlClient speaks (PRELOGIN, LOGIN7, SQL batch) and runs each batch on a SQLite database.
-'' Usage: mono SqlServer.exe <database file> [file.sql ...]   (the .sql files run when it creates the database)
+' Usage: mono SqlServer.exe <database file> [file.sql ...]   (the .sql files run when it creates the database)
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
