@@ -113,7 +113,8 @@ Public Module SqlServer
             header = s.ReadBytes(8)
             If header.Length < 8 Then Return Nothing
             type = header(0)
-            body.Write(s.ReadBytes(header(2) * 256 + header(3) - 8), 0, header(2) * 256 + header(3) - 8)
+            Dim part = s.ReadBytes(header(2) * 256 + header(3) - 8)
+            body.Write(part, 0, part.Length)
         Loop Until (header(1) And 1) = 1
         Return body.ToArray()
     End Function
