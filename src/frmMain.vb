@@ -2,7 +2,7 @@ Imports System.ComponentModel
 
 Public Class frmMain
     Private forceClose As Boolean = False
-    Private Shared WM_QUERYENDSESSION As Integer = 17
+    Private Const WM_QUERYENDSESSION As Integer = &H11
 
     Private Sub frmMain_Load(ByVal sender As System.Object, _
       ByVal e As System.EventArgs) Handles MyBase.Load
